@@ -115,6 +115,7 @@ Public Class 補修戦略
 
         all = dv.Table.Columns.Count - 1
         cnt = dv.Table.Rows.Count - 1
+        OptimizationState.nc = cnt
 
         For i = 0 To cnt
             cnt_c = 1
@@ -266,13 +267,13 @@ Public Class 補修戦略
         rb_random.Enabled = True
         rb_sinario.Enabled = True
 
-        ReDim tx_r(OptimizationState.nc, OptimizationState.nc)
+        ReDim tx_r(OptimizationState.nc, OptimizationState.strn - 1)
         ReDim lb_c_r(OptimizationState.nc)
-        ReDim lb_r_r(OptimizationState.nc)
-        ReDim tx_r2(OptimizationState.nc, OptimizationState.nc)
-        ReDim tx_r3(OptimizationState.nc, OptimizationState.nc)
-        ReDim lb_r_r2(OptimizationState.nc)
-        ReDim lb_r_r3(OptimizationState.nc)
+        ReDim lb_r_r(OptimizationState.strn - 1)
+        ReDim tx_r2(OptimizationState.nc, OptimizationState.strn - 1)
+        ReDim tx_r3(OptimizationState.nc, OptimizationState.strn - 1)
+        ReDim lb_r_r2(OptimizationState.strn - 1)
+        ReDim lb_r_r3(OptimizationState.strn - 1)
 
 
         ReDim tx(OptimizationState.nc, OptimizationState.nc)
@@ -348,8 +349,6 @@ Public Class 補修戦略
     End Sub
 
     Private Sub bt計算_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles bt計算.Click
-        gp2.Enabled = False
-        gp2.BackColor = Color.Gray
         ReDim p(OptimizationState.nc, OptimizationState.nc + (OptimizationState.strn * 2))
 
         ReDim d_ave(OptimizationState.nc)
@@ -368,6 +367,8 @@ Public Class 補修戦略
             MessageBox.Show("割引率が正しくありません。", "エラー", MessageBoxButtons.OK)
             Exit Sub
         End If
+        gp2.Enabled = False
+        gp2.BackColor = Color.Gray
         dr = (1 / (1 + (CDbl(Me.tx割引率.Text) * 0.01)))
         With OptimizationState.opt
             For i = 0 To OptimizationState.nc
