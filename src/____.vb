@@ -108,6 +108,7 @@ Public Class 補修戦略
 
         Catch ex As Exception
             MessageBox.Show(ex.Message)
+            Exit Sub
         End Try
 
         dv = New DataView
@@ -211,6 +212,7 @@ Public Class 補修戦略
 
         Catch ex As Exception
             MessageBox.Show(ex.Message)
+            Exit Sub
         End Try
 
         dv = New DataView
@@ -241,7 +243,7 @@ Public Class 補修戦略
         ReDim 判定(strnmax - 1)
         Dim n As Integer = 0
         Dim item As Integer = 0
-        For j = 0 To strnmax - 1
+        For j = 0 To Math.Min(strnmax, (dv.Table.Columns.Count - 1) \ 3) - 1
             判定(j) = False
             For i = 0 To OptimizationState.nc
                 If dv(i)(3 * j + 1).GetType.ToString = "System.DBNull" Then
@@ -363,7 +365,7 @@ Public Class 補修戦略
         ReDim uua(OptimizationState.nc)
         ReDim ek_dis(OptimizationState.nc)
         ReDim ek_ave(OptimizationState.nc)
-        If CDbl(Me.tx割引率.Text) >= 100 Then
+        If Not IsNumeric(Me.tx割引率.Text) OrElse CDbl(Me.tx割引率.Text) >= 100 Then
             MessageBox.Show("割引率が正しくありません。", "エラー", MessageBoxButtons.OK)
             Exit Sub
         End If
@@ -444,6 +446,7 @@ Public Class 補修戦略
         gp4.BackColor = Color.WhiteSmoke
         gp5.BackColor = Color.WhiteSmoke
         bt保存.Enabled = True
+        保存判定 = False
         MessageBox.Show("計算が終了しました！！", "補修戦略", MessageBoxButtons.OK, MessageBoxIcon.Information, MessageBoxDefaultButton.Button1)
     End Sub
 

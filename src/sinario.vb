@@ -94,6 +94,7 @@ Partial Public Class sinario
             .Font = New System.Drawing.Font("MS UI Gothic", フォント, System.Drawing.FontStyle.Bold, System.Drawing.GraphicsUnit.Point, CType(128, Byte))
             .Size = New System.Drawing.Size(幅, 高さ)
             .TabIndex = 300
+            .DropDownStyle = ComboBoxStyle.DropDownList
 
             .Location = New System.Drawing.Point(横位置, 縦位置)
 

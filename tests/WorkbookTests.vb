@@ -3,23 +3,31 @@
 ''' writes the results workbook (job 10).
 ''' </summary>
 Public Class WorkbookTests
-    <Fact>
-    Public Sub Read_SheetAsTheFormsDo()
-        Dim book As New NPOI.HSSF.UserModel.HSSFWorkbook
-        Dim sheet As NPOI.SS.UserModel.ISheet = book.CreateSheet("Sheet1")
-        sheet.CreateRow(0).CreateCell(0).SetCellValue("状態")
-        sheet.GetRow(0).CreateCell(1).SetCellValue("戦略名1")
-        sheet.GetRow(0).CreateCell(3).SetCellValue("戦略名1")
-        sheet.CreateRow(1).CreateCell(0).SetCellValue(1)
-        sheet.GetRow(1).CreateCell(1).SetCellValue("放置")
-        sheet.CreateRow(2).CreateCell(0).SetCellValue(2)
-        sheet.GetRow(2).CreateCell(1).SetCellValue("補修A")
-        sheet.GetRow(2).CreateCell(2).SetCellValue(20)
-        sheet.GetRow(2).CreateCell(3).SetCellValue(1)
+    ' Writes the rows to Sheet1 of a new .xls in the temp folder; Nothing leaves a cell empty.
+    Friend Shared Function Book(ByVal ParamArray rows() As Array) As String
+        Dim workbook As New NPOI.HSSF.UserModel.HSSFWorkbook
+        Dim sheet As NPOI.SS.UserModel.ISheet = workbook.CreateSheet("Sheet1")
+        For r As Integer = 0 To rows.Length - 1
+            Dim row As NPOI.SS.UserModel.IRow = sheet.CreateRow(r)
+            For c As Integer = 0 To rows(r).Length - 1
+                Dim value As Object = rows(r).GetValue(c)
+                If TypeOf value Is String Then
+                    row.CreateCell(c).SetCellValue(CStr(value))
+                ElseIf value IsNot Nothing Then
+                    row.CreateCell(c).SetCellValue(CDbl(value))
+                End If
+            Next
+        Next
         Dim FN As String = IO.Path.GetTempFileName
         Using stream As New IO.FileStream(FN, IO.FileMode.Create)
-            book.Write(stream)
+            workbook.Write(stream)
         End Using
+        Return FN
+    End Function
+
+    <Fact>
+    Public Sub Read_SheetAsTheFormsDo()
+        Dim FN As String = Book({"状態", "戦略名1", Nothing, "戦略名1"}, {1, "放置"}, {2, "補修A", 20, 1})
 
         ' The stand-in's types share their names with System.Data's, so they are taken from the program.
         Dim program As Reflection.Assembly = GetType(補修戦略).Assembly

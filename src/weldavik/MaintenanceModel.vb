@@ -17,7 +17,7 @@ Public Class MaintenanceModel
     ''' Row 0 holds relative costs and row 1 life-cycle costs, indexed by state.
     ''' </summary>
     Private dob1_r(1, StateLimit) As Double
-    Private int_o(0) As Integer
+    Private int_o(1) As Integer
     Private str_o(1) As String
 
 
@@ -124,10 +124,10 @@ Public Class MaintenanceModel
     End Property
     Public Property o状態数() As Integer
         Get
-            o状態数 = int_o(0)
+            o状態数 = int_o(1)
         End Get
         Set(ByVal Value As Integer)
-            Value = int_o(0)
+            int_o(1) = Value
         End Set
     End Property
     Public Property o戦略数() As Integer
