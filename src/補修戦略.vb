@@ -13,7 +13,6 @@ Public Class 補修戦略
     Overloads Shared Sub Main()
         Application.Run(New 補修戦略)
     End Sub
-    Private bl As Boolean
     Private 保存判定 As Boolean
     Dim strnmax As Integer = 4 '補修戦略の候補の最大数　4つ以上の場合はこの変数を修正
     Dim p(,) As Double  '推移確率行列
@@ -54,13 +53,12 @@ Public Class 補修戦略
     Public form2 As sinario
 
     Private Sub 補修戦略_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
-        bl = True
         bt保存.Enabled = False
         rb最適.Checked = True
         rb平均.Checked = True
         rb_random.Checked = True
 
-        boo(bl)
+        step1有効(True)
         gp1.BackColor = Color.WhiteSmoke
 
     End Sub
@@ -682,18 +680,18 @@ Public Class 補修戦略
         gp4.BackColor = Color.Gray
         gp5.BackColor = Color.Gray
         bt_ret.BackColor = Color.Gray
-        boo(True)
+        step1有効(True)
 
     End Sub
 
-    Public Sub boo(ByVal boo As Boolean)
-        btP読込.Enabled = boo
-        gp1.Enabled = boo
-        gp2.Enabled = Not (boo)
-        gp3.Enabled = Not (boo)
-        gp4.Enabled = Not (boo)
-        gp5.Enabled = Not (boo)
-        bt_ret.Enabled = Not (boo)
+    Public Sub step1有効(ByVal 有効 As Boolean)
+        btP読込.Enabled = 有効
+        gp1.Enabled = 有効
+        gp2.Enabled = Not (有効)
+        gp3.Enabled = Not (有効)
+        gp4.Enabled = Not (有効)
+        gp5.Enabled = Not (有効)
+        bt_ret.Enabled = Not (有効)
     End Sub
 
     Private Sub rb_sinario_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles rb_sinario.Click
