@@ -454,7 +454,6 @@ Public Class 補修戦略
         Dim t As Integer
         Dim d As Double
         Dim o As String = Nothing
-        Dim normarl As Boolean = True
 
         tab.SelectedIndex = 2
         tab結果.Controls.Clear()
@@ -479,9 +478,9 @@ Public Class 補修戦略
 
                 Case 1
                     Select Case rb平均.Checked
-                        Case normarl
+                        Case True
                             o = "相対費用"
-                        Case Not normarl
+                        Case False
                             o = "LCC"
                     End Select
             End Select
@@ -490,7 +489,7 @@ Public Class 補修戦略
         Next
 
         Select Case rb平均.Checked
-            Case normarl
+            Case True
                 l = 200
                 t = CInt(180 + (28 * ((OptimizationState.nc / 2) + 1)) + 5)
                 o = "平均費用"
@@ -502,16 +501,16 @@ Public Class 補修戦略
                 Dim oo As String = d.ToString("C")
                 OptimizationState.タブt(tx_h(0), Me.tab結果, 80, 20, l, t, oo, 9)
 
-            Case Not normarl
+            Case False
         End Select
         For i = 0 To OptimizationState.nc
             l = 180
             t = CInt(180 - (28 * ((OptimizationState.nc / 2) - i)))
             Select Case rb平均.Checked
-                Case normarl
+                Case True
                     o = OptimizationState.opt.r平均戦略名(i).ToString
                     OptimizationState.タブt(tx_a(0, i), Me.tab結果, 95, 20, l, t, o, 9)
-                Case Not normarl
+                Case False
                     o = OptimizationState.opt.r割引戦略名(i).ToString
                     OptimizationState.タブt(tx_a(0, i), Me.tab結果, 95, 20, l, t, o, 9)
             End Select
@@ -523,11 +522,11 @@ Public Class 補修戦略
             l = 180 + 130
             t = CInt(180 - (28 * ((OptimizationState.nc / 2) - i)))
             Select Case rb平均.Checked
-                Case normarl
+                Case True
                     d = OptimizationState.opt.r相対費用(i)
                     Dim ii As String = d.ToString("C")
                     OptimizationState.タブt(tx_a2(0, i), Me.tab結果, 95, 20, l, t, ii, 9)
-                Case Not normarl
+                Case False
                     d = OptimizationState.opt.rLCC(i)
                     Dim ii As String = d.ToString("C")
                     OptimizationState.タブt(tx_a2(0, i), Me.tab結果, 95, 20, l, t, ii, 9)
@@ -578,8 +577,7 @@ Public Class 補修戦略
         With tb保存.Rows
             .Add(New Object() {"状態数", (OptimizationState.nc + 1).ToString})
             .Add(New Object() {"最大戦略数", OptimizationState.strn.ToString})
-            Dim normarl As Boolean = True
-            Select Case normarl
+            Select Case True
                 Case rb_random.Checked
                     .Add(New Object() {"最適化分析？orシナリオ分析？", "最適化分析"})
                 Case rb_sinario.Checked
