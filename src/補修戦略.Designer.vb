@@ -35,7 +35,7 @@ Partial Class 補修戦略
     Friend WithEvents tx割引率 As System.Windows.Forms.TextBox
     Friend WithEvents Label2 As System.Windows.Forms.Label
     Friend WithEvents rb_sinario As System.Windows.Forms.RadioButton
-    Friend WithEvents rb_random As System.Windows.Forms.RadioButton
+    Friend WithEvents rb最適化 As System.Windows.Forms.RadioButton
     Friend WithEvents gp2 As System.Windows.Forms.GroupBox
     Friend WithEvents gp3 As System.Windows.Forms.GroupBox
     Friend WithEvents gp4 As System.Windows.Forms.GroupBox
@@ -59,7 +59,7 @@ Partial Class 補修戦略
         Me.tx割引率 = New System.Windows.Forms.TextBox
         Me.Label2 = New System.Windows.Forms.Label
         Me.rb_sinario = New System.Windows.Forms.RadioButton
-        Me.rb_random = New System.Windows.Forms.RadioButton
+        Me.rb最適化 = New System.Windows.Forms.RadioButton
         Me.btR読込 = New System.Windows.Forms.Button
         Me.gp3 = New System.Windows.Forms.GroupBox
         Me.rb事後 = New System.Windows.Forms.RadioButton
@@ -159,7 +159,7 @@ Partial Class 補修戦略
         Me.gp2.Controls.Add(Me.tx割引率)
         Me.gp2.Controls.Add(Me.Label2)
         Me.gp2.Controls.Add(Me.rb_sinario)
-        Me.gp2.Controls.Add(Me.rb_random)
+        Me.gp2.Controls.Add(Me.rb最適化)
         Me.gp2.Controls.Add(Me.btR読込)
         Me.gp2.Location = New System.Drawing.Point(16, 104)
         Me.gp2.Name = "gp2"
@@ -205,13 +205,13 @@ Partial Class 補修戦略
         Me.rb_sinario.TabIndex = 10
         Me.rb_sinario.Text = "シナリオ"
         '
-        'rb_random
+        'rb最適化
         '
-        Me.rb_random.Location = New System.Drawing.Point(8, 80)
-        Me.rb_random.Name = "rb_random"
-        Me.rb_random.Size = New System.Drawing.Size(104, 16)
-        Me.rb_random.TabIndex = 9
-        Me.rb_random.Text = "最適化"
+        Me.rb最適化.Location = New System.Drawing.Point(8, 80)
+        Me.rb最適化.Name = "rb最適化"
+        Me.rb最適化.Size = New System.Drawing.Size(104, 16)
+        Me.rb最適化.TabIndex = 9
+        Me.rb最適化.Text = "最適化"
         '
         'btR読込
         '

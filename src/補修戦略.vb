@@ -56,7 +56,7 @@ Public Class 補修戦略
         bt保存.Enabled = False
         rb最適.Checked = True
         rb平均.Checked = True
-        rb_random.Checked = True
+        rb最適化.Checked = True
 
         step1有効(True)
         gp1.BackColor = Color.WhiteSmoke
@@ -167,7 +167,7 @@ Public Class 補修戦略
         gp2.BackColor = Color.WhiteSmoke
 
         btR読込.Enabled = True
-        rb_random.Enabled = False
+        rb最適化.Enabled = False
         rb_sinario.Enabled = False
     End Sub
 
@@ -264,7 +264,7 @@ Public Class 補修戦略
             Exit Sub
         End If
         OptimizationState.strn = item
-        rb_random.Enabled = True
+        rb最適化.Enabled = True
         rb_sinario.Enabled = True
 
         ReDim tx_r(OptimizationState.nc, OptimizationState.strn - 1)
@@ -388,7 +388,7 @@ Public Class 補修戦略
             Next
         End With
         Select Case True
-            Case rb_random.Checked
+            Case rb最適化.Checked
                 Select Case True
                     Case rb最適.Checked
                         OptimizationState.opt.o補修シナリオ = rb最適.Text
@@ -578,7 +578,7 @@ Public Class 補修戦略
             .Add(New Object() {"状態数", (OptimizationState.nc + 1).ToString})
             .Add(New Object() {"最大戦略数", OptimizationState.strn.ToString})
             Select Case True
-                Case rb_random.Checked
+                Case rb最適化.Checked
                     .Add(New Object() {"最適化分析？orシナリオ分析？", "最適化分析"})
                 Case rb_sinario.Checked
                     .Add(New Object() {"最適化分析？orシナリオ分析？", "シナリオ分析"})
@@ -700,8 +700,8 @@ Public Class 補修戦略
         rb予防.Enabled = False
     End Sub
 
-    Private Sub rb_random_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles rb_random.CheckedChanged
-        If rb_random.Checked Then
+    Private Sub rb最適化_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles rb最適化.CheckedChanged
+        If rb最適化.Checked Then
             rb最適.Enabled = True
             rb事後.Enabled = True
             rb予防.Enabled = True
