@@ -37,8 +37,6 @@ Partial Public Class sinario
 
 
         For i = 0 To OptimizationState.nc
-            ラベル = (i + 1).ToString
-
             横位置 = 90
             縦位置 = 80 + i * 35
             幅 = 110

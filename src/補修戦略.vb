@@ -117,8 +117,7 @@ Public Class 補修戦略
         OptimizationState.nc = cnt
 
         For i = 0 To cnt
-            cnt_c = 1
-            If dv(i)(cnt_c).GetType().ToString() = "System.DBNull" Then
+            If dv(i)(1).GetType().ToString() = "System.DBNull" Then
                 OptimizationState.nc = i - 1
                 Exit For
             End If
@@ -239,7 +238,6 @@ Public Class 補修戦略
         End If
 
         ReDim 判定(strnmax - 1)
-        Dim n As Integer = 0
         Dim item As Integer = 0
         For j = 0 To Math.Min(strnmax, (dv.Table.Columns.Count - 1) \ 3) - 1
             判定(j) = False
@@ -518,7 +516,6 @@ Public Class 補修戦略
 
         Next
         For i = 0 To OptimizationState.nc - 1
-            tx_a2(0, i) = New TextBox
             l = 180 + 130
             t = CInt(180 - (28 * ((OptimizationState.nc / 2) - i)))
             Select Case rb平均.Checked
@@ -537,16 +534,12 @@ Public Class 補修戦略
     End Sub
 
     Private Sub bt保存_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles bt保存.Click
-        Dim cnc As System.Data.OleDb.OleDbConnection
-        Dim daapt As System.Data.OleDb.OleDbDataAdapter
-        Dim cmd As System.Data.OleDb.OleDbCommand
         Dim path As String
         Dim row As DataRow
         tb保存 = New DataTable
         tb行列 = New DataTable
         tb戦略 = New DataTable
 
-        Dim window As SaveFileDialog = SaveFileDialog1
         With tb保存.Columns
             .Add("健全度", GetType(System.Object))
             .Add("割引補修戦略", GetType(System.Object))
@@ -556,7 +549,6 @@ Public Class 補修戦略
             .Add("平均費用", GetType(System.Object))
         End With
         For j = 0 To OptimizationState.nc
-            Dim item As Integer = 0
             With OptimizationState.opt
                 row = tb保存.NewRow
                 row("健全度") = (j + 1).ToString
@@ -623,10 +615,6 @@ Public Class 補修戦略
             tb戦略.Rows.Add(row)
         Next
 
-        cnc = New System.Data.OleDb.OleDbConnection
-        daapt = New System.Data.OleDb.OleDbDataAdapter
-        cmd = New System.Data.OleDb.OleDbCommand
-
         Dim mdt(2) As DataTable
         Dim name(2) As String
 
@@ -636,7 +624,7 @@ Public Class 補修戦略
 
         path = System.IO.Directory.GetCurrentDirectory
 
-        With window
+        With SaveFileDialog1
             .Filter = "Microsoft Excel ブック (*.xls)|*.xls"
             .InitialDirectory = path
             If .ShowDialog() = DialogResult.Cancel Then
@@ -649,7 +637,7 @@ Public Class 補修戦略
             mdt(0) = tb保存
             mdt(1) = tb行列
             mdt(2) = tb戦略
-            OptimizationState.xls_from_table_adding_sheet(window.FileName(), mdt, name, 3)
+            OptimizationState.xls_from_table_adding_sheet(SaveFileDialog1.FileName, mdt, name, 3)
         Catch ex As Exception
             MessageBox.Show(ex.ToString)
             Exit Sub
