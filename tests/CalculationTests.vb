@@ -1,5 +1,5 @@
 ''' <summary>
-''' Step 3 (jobs 5–8): the module's routines as bt計算 calls them, on the hand-worked example of a
+''' Step 3: the module's routines as bt計算 calls them, on the hand-worked example of a
 ''' 3-state matrix and two strategies at 割引率 4 %.
 ''' </summary>
 Public Class CalculationTests

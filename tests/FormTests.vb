@@ -1,8 +1,7 @@
 <Assembly: CollectionBehavior(DisableTestParallelization:=True)>
 
 ''' <summary>
-''' The windows as a user meets them (jobs 1–4, 9 and 11, and step 3's checks); they need a display
-''' (xvfb-run).
+''' The windows as a user meets them (steps 1–4, the scenario and はじめから); they need a display (xvfb-run).
 ''' </summary>
 Public Class FormTests
     Private Shared Function Find(Of T As Control)(ByVal form As Form, ByVal name As String) As T

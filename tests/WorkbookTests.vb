@@ -1,6 +1,6 @@
 ''' <summary>
-''' Steps 1–2 read Sheet1 through the OleDb stand-in as btP読込 / btR読込 do (jobs 2–3); step 5
-''' writes the results workbook (job 10).
+''' Steps 1–2 read Sheet1 through the OleDb stand-in as btP読込 / btR読込 do; step 5 writes the
+''' results workbook.
 ''' </summary>
 Public Class WorkbookTests
     ' Writes the rows to Sheet1 of a new .xls in the temp folder; Nothing leaves a cell empty.
